@@ -94,6 +94,9 @@ Module Utils_UsefulFunctions
     Public Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Int32) As Int16
     Private Const PRESSED_NOW As Integer = &H8000
     Private Const PRESSED_AFTER_PREVIOUS_CALL As Integer = &H1
+    Public Const VK_LBUTTON As Integer = &H1
+    Public Const VK_RBUTTON As Integer = &H2
+    Public Const VK_MBUTTON As Integer = &H4
     Public Function Key(k As Integer) As Boolean
         ' GetAsyncKeyState returns an Int16 that is negative while the key is held. Widening it
         ' sign-extends the value, so the And with &H8000 still sees the bit.
