@@ -7,4 +7,4 @@ point_ftp_host
 start_display
 start_ftp_server
 trap 'kill $FTP_PID $XVFB_PID 2>/dev/null' EXIT
-dotnet test "$ROOT/tests/MelreVel.Tests/MelreVel.Tests.vbproj" -nologo "$@"
+timeout 1200 dotnet test "$ROOT/tests/MelreVel.Tests/MelreVel.Tests.vbproj" -nologo "$@"

@@ -38,6 +38,19 @@ Partial Class Form_Main
         Me.txtHttpFolder = New System.Windows.Forms.TextBox()
         Me.CheckBox_AutoHttp = New System.Windows.Forms.CheckBox()
         Me.GroupBox_Advancement = New System.Windows.Forms.GroupBox()
+        Me.Button_List = New System.Windows.Forms.Button()
+        Me.Button_Up = New System.Windows.Forms.Button()
+        Me.ListView_Files = New System.Windows.Forms.ListView()
+        Me.ColumnHeader_Name = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader_Size = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader_Type = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader_Modified = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ContextMenuStrip_Files = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.ToolStripMenuItem_NewFolder = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ToolStripMenuItem_Rename = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ToolStripMenuItem_Delete = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ImageList_Icons = New System.Windows.Forms.ImageList(Me.components)
+        Me.ContextMenuStrip_Files.SuspendLayout()
         Me.SuspendLayout()
         '
         'Label_SavedFtp
@@ -170,6 +183,94 @@ Partial Class Form_Main
         Me.CheckBox_AutoHttp.Text = "Automatic"
         Me.CheckBox_AutoHttp.UseVisualStyleBackColor = True
         '
+        'Button_List
+        '
+        Me.Button_List.Location = New System.Drawing.Point(90, 126)
+        Me.Button_List.Name = "Button_List"
+        Me.Button_List.Size = New System.Drawing.Size(60, 24)
+        Me.Button_List.TabIndex = 14
+        Me.Button_List.Text = "List"
+        Me.Button_List.UseVisualStyleBackColor = True
+        '
+        'Button_Up
+        '
+        Me.Button_Up.Location = New System.Drawing.Point(156, 126)
+        Me.Button_Up.Name = "Button_Up"
+        Me.Button_Up.Size = New System.Drawing.Size(60, 24)
+        Me.Button_Up.TabIndex = 15
+        Me.Button_Up.Text = "Up"
+        Me.Button_Up.UseVisualStyleBackColor = True
+        '
+        'ListView_Files
+        '
+        Me.ListView_Files.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ListView_Files.AllowDrop = True
+        Me.ListView_Files.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader_Name, Me.ColumnHeader_Size, Me.ColumnHeader_Type, Me.ColumnHeader_Modified})
+        Me.ListView_Files.ContextMenuStrip = Me.ContextMenuStrip_Files
+        Me.ListView_Files.FullRowSelect = True
+        Me.ListView_Files.HideSelection = False
+        Me.ListView_Files.LabelEdit = True
+        Me.ListView_Files.Location = New System.Drawing.Point(12, 158)
+        Me.ListView_Files.Name = "ListView_Files"
+        Me.ListView_Files.Size = New System.Drawing.Size(760, 330)
+        Me.ListView_Files.SmallImageList = Me.ImageList_Icons
+        Me.ListView_Files.TabIndex = 16
+        Me.ListView_Files.UseCompatibleStateImageBehavior = False
+        Me.ListView_Files.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader_Name
+        '
+        Me.ColumnHeader_Name.Text = "Name"
+        Me.ColumnHeader_Name.Width = 340
+        '
+        'ColumnHeader_Size
+        '
+        Me.ColumnHeader_Size.Text = "Size"
+        Me.ColumnHeader_Size.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader_Size.Width = 110
+        '
+        'ColumnHeader_Type
+        '
+        Me.ColumnHeader_Type.Text = "Type"
+        Me.ColumnHeader_Type.Width = 80
+        '
+        'ColumnHeader_Modified
+        '
+        Me.ColumnHeader_Modified.Text = "Modified"
+        Me.ColumnHeader_Modified.Width = 200
+        '
+        'ContextMenuStrip_Files
+        '
+        Me.ContextMenuStrip_Files.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem_NewFolder, Me.ToolStripMenuItem_Rename, Me.ToolStripMenuItem_Delete})
+        Me.ContextMenuStrip_Files.Name = "ContextMenuStrip_Files"
+        Me.ContextMenuStrip_Files.Size = New System.Drawing.Size(136, 70)
+        '
+        'ToolStripMenuItem_NewFolder
+        '
+        Me.ToolStripMenuItem_NewFolder.Name = "ToolStripMenuItem_NewFolder"
+        Me.ToolStripMenuItem_NewFolder.Size = New System.Drawing.Size(135, 22)
+        Me.ToolStripMenuItem_NewFolder.Text = "New folder"
+        '
+        'ToolStripMenuItem_Rename
+        '
+        Me.ToolStripMenuItem_Rename.Name = "ToolStripMenuItem_Rename"
+        Me.ToolStripMenuItem_Rename.Size = New System.Drawing.Size(135, 22)
+        Me.ToolStripMenuItem_Rename.Text = "Rename"
+        '
+        'ToolStripMenuItem_Delete
+        '
+        Me.ToolStripMenuItem_Delete.Name = "ToolStripMenuItem_Delete"
+        Me.ToolStripMenuItem_Delete.Size = New System.Drawing.Size(135, 22)
+        Me.ToolStripMenuItem_Delete.Text = "Delete"
+        '
+        'ImageList_Icons
+        '
+        Me.ImageList_Icons.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
+        Me.ImageList_Icons.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList_Icons.TransparentColor = System.Drawing.Color.Transparent
+        '
         'GroupBox_Advancement
         '
         Me.GroupBox_Advancement.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
@@ -177,7 +278,7 @@ Partial Class Form_Main
         Me.GroupBox_Advancement.Location = New System.Drawing.Point(12, 495)
         Me.GroupBox_Advancement.Name = "GroupBox_Advancement"
         Me.GroupBox_Advancement.Size = New System.Drawing.Size(760, 54)
-        Me.GroupBox_Advancement.TabIndex = 16
+        Me.GroupBox_Advancement.TabIndex = 17
         Me.GroupBox_Advancement.TabStop = False
         '
         'Form_Main
@@ -186,6 +287,9 @@ Partial Class Form_Main
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(784, 561)
         Me.Controls.Add(Me.GroupBox_Advancement)
+        Me.Controls.Add(Me.ListView_Files)
+        Me.Controls.Add(Me.Button_Up)
+        Me.Controls.Add(Me.Button_List)
         Me.Controls.Add(Me.CheckBox_AutoHttp)
         Me.Controls.Add(Me.txtHttpFolder)
         Me.Controls.Add(Me.Label_HttpFolder)
@@ -203,6 +307,7 @@ Partial Class Form_Main
         Me.Name = "Form_Main"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "MelreVel"
+        Me.ContextMenuStrip_Files.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -223,4 +328,16 @@ Partial Class Form_Main
     Friend WithEvents txtHttpFolder As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox_AutoHttp As System.Windows.Forms.CheckBox
     Friend WithEvents GroupBox_Advancement As System.Windows.Forms.GroupBox
+    Friend WithEvents Button_List As System.Windows.Forms.Button
+    Friend WithEvents Button_Up As System.Windows.Forms.Button
+    Friend WithEvents ListView_Files As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader_Name As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader_Size As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader_Type As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader_Modified As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ContextMenuStrip_Files As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem_NewFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem_Rename As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImageList_Icons As System.Windows.Forms.ImageList
 End Class

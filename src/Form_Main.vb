@@ -55,4 +55,99 @@ Public Class Form_Main
         If CheckBox_AutoHttp.Checked Then txtHttpFolder.Text = ConvertFTP_ToArubaHTTP(txtFtpFolder.Text)
     End Sub
 
+    '' ---------------------------------------------------------------------------------------   REMOTE FOLDER
+    Private Function CurrentFtpFolder() As String
+        If txtFtpFolder.Text.EndsWith("/") Then Return txtFtpFolder.Text
+        Return txtFtpFolder.Text & "/"
+    End Function
+
+    Friend Sub ListFtpFolder()
+        Sort_ListView_Stop()
+        Dim items As List(Of FileParams) = FTP_ListDirectoryDetails(txtFtpFolder.Text, txtUserName.Text, txtPassword.Text)
+        ListView_Files.Items.Clear()
+        For Each item As FileParams In items
+            Dim row As New ListViewItem(item.FileName, IconKey(item))
+            ' Sub-item 1 is the size in KB ("1.234 KB"), sub-item 2 the type that the sort reads.
+            row.SubItems.Add(If(item.Type = "dir", "", Format(Math.Ceiling(item.Length / 1024), "#,##0") & " KB"))
+            row.SubItems.Add(item.Type)
+            row.SubItems.Add(item.Modified)
+            row.Tag = item
+            ListView_Files.Items.Add(row)
+        Next
+        UpdateFolderStats(items)
+    End Sub
+
+    ' One shell icon per extension; a row whose icon can't be had stays without one.
+    Private Function IconKey(item As FileParams) As String
+        Dim key As String = If(item.Type = "dir", "dir", "file" & IO.Path.GetExtension(item.FileName).ToLower())
+        If Not ImageList_Icons.Images.ContainsKey(key) Then
+            Dim ico As Icon = If(item.Type = "dir", FileIcons.getFolderSmallIcon(), FileIcons.getSmallIcon(item.FileName))
+            If ico Is Nothing Then Return ""
+            ImageList_Icons.Images.Add(key, ico)
+        End If
+        Return key
+    End Function
+
+    Private Sub Button_List_Click(sender As Object, e As EventArgs) Handles Button_List.Click
+        ListFtpFolder()
+    End Sub
+
+    Friend Sub ListView_Files_DoubleClick(sender As Object, e As EventArgs) Handles ListView_Files.DoubleClick
+        If ListView_Files.SelectedItems.Count = 0 Then Return
+        Dim item As FileParams = DirectCast(ListView_Files.SelectedItems(0).Tag, FileParams)
+        If item.Type <> "dir" Then Return
+        txtFtpFolder.Text = item.CompletePath & "/"
+        ListFtpFolder()
+    End Sub
+
+    Private Sub Button_Up_Click(sender As Object, e As EventArgs) Handles Button_Up.Click
+        txtFtpFolder.Text = RemoveLastFolderFromUrl(txtFtpFolder.Text)
+        ListFtpFolder()
+    End Sub
+
+    Friend Sub ListView_Files_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles ListView_Files.ColumnClick
+        Sort_ListViewColumn(ListView_Files, e.Column)
+    End Sub
+
+    '' ---------------------------------------------------------------------------------------   NEW FOLDER, RENAME, DELETE
+    Private Sub ToolStripMenuItem_NewFolder_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem_NewFolder.Click
+        Dim name As String = InputBox("Name of the new folder:", "New folder")
+        If name <> "" Then MakeFtpFolder(name)
+    End Sub
+
+    Friend Sub MakeFtpFolder(name As String)
+        FTP_MakeDirectory(CurrentFtpFolder() & name, txtUserName.Text, txtPassword.Text)
+        ListFtpFolder()
+    End Sub
+
+    Private Sub ToolStripMenuItem_Rename_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem_Rename.Click
+        If ListView_Files.SelectedItems.Count > 0 Then ListView_Files.SelectedItems(0).BeginEdit()
+    End Sub
+
+    Friend Sub ListView_Files_AfterLabelEdit(sender As Object, e As LabelEditEventArgs) Handles ListView_Files.AfterLabelEdit
+        ' The new name shows through the listing below, so the edit itself is never kept.
+        e.CancelEdit = True
+        Dim item As FileParams = DirectCast(ListView_Files.Items(e.Item).Tag, FileParams)
+        If String.IsNullOrEmpty(e.Label) OrElse e.Label = item.FileName Then Return
+        FTP_RenameFile(item.CompletePath, e.Label, txtUserName.Text, txtPassword.Text)
+        ListFtpFolder()
+    End Sub
+
+    Private Sub ToolStripMenuItem_Delete_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem_Delete.Click
+        If ListView_Files.SelectedItems.Count = 0 Then Return
+        If MsgBox("Delete the selected items from the server?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) = MsgBoxResult.Yes Then DeleteSelected()
+    End Sub
+
+    Friend Sub DeleteSelected()
+        For Each row As ListViewItem In ListView_Files.SelectedItems
+            Dim item As FileParams = DirectCast(row.Tag, FileParams)
+            If item.Type = "dir" Then
+                FTP_RemoveDirectory(item.CompletePath, txtUserName.Text, txtPassword.Text)
+            Else
+                FTP_DeleteFile(item.CompletePath, txtUserName.Text, txtPassword.Text)
+            End If
+        Next
+        ListFtpFolder()
+    End Sub
+
 End Class

@@ -26,4 +26,31 @@ Module Helpers
         Return f
     End Function
 
+    ''' <summary>A new folder on the local FTP server (user and password melrevel); its FTP url.</summary>
+    Friend Function NewServerFolder(ByRef localPath As String) As String
+        Dim name As String = "www.test.example/t" & Guid.NewGuid().ToString("N")
+        localPath = Path.Combine(Environment.GetEnvironmentVariable("MELREVEL_FTP_ROOT"), name)
+        Directory.CreateDirectory(localPath)
+        Return "ftp://ftp.hosting-server.example/" & name & "/"
+    End Function
+
+    Friend Function StartOn(ftpFolder As String) As Form_Main
+        Dim f As Form_Main = StartClean()
+        f.CheckBox_AutoHttp.Checked = False
+        f.txtHttpFolder.Text = ""
+        f.txtFtpFolder.Text = ftpFolder
+        f.txtUserName.Text = "melrevel"
+        f.txtPassword.Text = "melrevel"
+        Return f
+    End Function
+
+    Friend Function RowNames(f As Form_Main) As String()
+        Return f.ListView_Files.Items.Cast(Of ListViewItem)().Select(Function(r) r.Text).ToArray()
+    End Function
+
+    Friend Sub SelectRow(f As Form_Main, name As String)
+        f.ListView_Files.SelectedItems.Clear()
+        f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = name).Selected = True
+    End Sub
+
 End Module
