@@ -50,7 +50,11 @@ Partial Class Form_Main
         Me.ToolStripMenuItem_Rename = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem_Delete = New System.Windows.Forms.ToolStripMenuItem()
         Me.ImageList_Icons = New System.Windows.Forms.ImageList(Me.components)
+        Me.ProgressBar_Download = New System.Windows.Forms.ProgressBar()
+        Me.Label_Progress = New System.Windows.Forms.Label()
+        Me.Button_Abort = New System.Windows.Forms.Button()
         Me.ContextMenuStrip_Files.SuspendLayout()
+        Me.GroupBox_Advancement.SuspendLayout()
         Me.SuspendLayout()
         '
         'Label_SavedFtp
@@ -275,11 +279,40 @@ Partial Class Form_Main
         '
         Me.GroupBox_Advancement.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.GroupBox_Advancement.Controls.Add(Me.Button_Abort)
+        Me.GroupBox_Advancement.Controls.Add(Me.Label_Progress)
+        Me.GroupBox_Advancement.Controls.Add(Me.ProgressBar_Download)
         Me.GroupBox_Advancement.Location = New System.Drawing.Point(12, 495)
         Me.GroupBox_Advancement.Name = "GroupBox_Advancement"
         Me.GroupBox_Advancement.Size = New System.Drawing.Size(760, 54)
         Me.GroupBox_Advancement.TabIndex = 17
         Me.GroupBox_Advancement.TabStop = False
+        '
+        'ProgressBar_Download
+        '
+        Me.ProgressBar_Download.Location = New System.Drawing.Point(10, 20)
+        Me.ProgressBar_Download.Name = "ProgressBar_Download"
+        Me.ProgressBar_Download.Size = New System.Drawing.Size(300, 22)
+        Me.ProgressBar_Download.TabIndex = 0
+        '
+        'Label_Progress
+        '
+        Me.Label_Progress.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Label_Progress.Location = New System.Drawing.Point(320, 24)
+        Me.Label_Progress.Name = "Label_Progress"
+        Me.Label_Progress.Size = New System.Drawing.Size(344, 18)
+        Me.Label_Progress.TabIndex = 1
+        '
+        'Button_Abort
+        '
+        Me.Button_Abort.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Button_Abort.Location = New System.Drawing.Point(674, 19)
+        Me.Button_Abort.Name = "Button_Abort"
+        Me.Button_Abort.Size = New System.Drawing.Size(76, 24)
+        Me.Button_Abort.TabIndex = 2
+        Me.Button_Abort.Text = "Abort"
+        Me.Button_Abort.UseVisualStyleBackColor = True
         '
         'Form_Main
         '
@@ -308,6 +341,7 @@ Partial Class Form_Main
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "MelreVel"
         Me.ContextMenuStrip_Files.ResumeLayout(False)
+        Me.GroupBox_Advancement.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -340,4 +374,7 @@ Partial Class Form_Main
     Friend WithEvents ToolStripMenuItem_Rename As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem_Delete As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ImageList_Icons As System.Windows.Forms.ImageList
+    Friend WithEvents ProgressBar_Download As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label_Progress As System.Windows.Forms.Label
+    Friend WithEvents Button_Abort As System.Windows.Forms.Button
 End Class

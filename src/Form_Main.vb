@@ -150,4 +150,53 @@ Public Class Form_Main
         ListFtpFolder()
     End Sub
 
+    '' ---------------------------------------------------------------------------------------   UPLOAD
+    Private Sub ListView_Files_DragEnter(sender As Object, e As DragEventArgs) Handles ListView_Files.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then e.Effect = DragDropEffects.Copy
+    End Sub
+
+    Friend Sub ListView_Files_DragDrop(sender As Object, e As DragEventArgs) Handles ListView_Files.DragDrop
+        For Each file As String In DirectCast(e.Data.GetData(DataFormats.FileDrop), String())
+            FTP_Upload(file, CurrentFtpFolder() & GetName(file), txtUserName.Text, txtPassword.Text)
+        Next
+        ListFtpFolder()
+    End Sub
+
+    '' ---------------------------------------------------------------------------------------   DOWNLOAD
+    Private Sub ListView_Files_ItemDrag(sender As Object, e As ItemDragEventArgs) Handles ListView_Files.ItemDrag
+        ' The drag gives the pointer feedback; where it ends is read from the window under the pointer.
+        ListView_Files.DoDragDrop(e.Item, DragDropEffects.Copy)
+        WaitMouseOff()
+        Dim destination As String = Get_DropDestinationPath()
+        If destination <> "" Then DownloadSelected(destination)
+    End Sub
+
+    Friend Sub DownloadSelected(destination As String)
+        For Each row As ListViewItem In ListView_Files.SelectedItems
+            Dim item As FileParams = DirectCast(row.Tag, FileParams)
+            If item.Type = "dir" Then Continue For
+            If txtHttpFolder.Text <> "" Then
+                HTTP_Download(destination & item.FileName, txtHttpFolder.Text & item.FileName, AddressOf ShowProgress)
+            Else
+                FTP_Download(destination & item.FileName, item.CompletePath, txtUserName.Text, txtPassword.Text, item.Length)
+            End If
+        Next
+        FinalBeep()
+    End Sub
+
+    Private Sub ShowProgress(params As ProgressParams)
+        ' The last call, with progress 0, ends the download.
+        If params.progress = 0 Then
+            ProgressBar_Download.Value = 0
+            Label_Progress.Text = ""
+        Else
+            ProgressBar_Download.Value = CInt(params.progress)
+            Label_Progress.Text = params.progress & " %    " & CInt(params.kbps) & " kbps    " & FormatSeconds(params.secondsRemaining)
+        End If
+    End Sub
+
+    Private Sub Button_Abort_Click(sender As Object, e As EventArgs) Handles Button_Abort.Click
+        AbortFlag = True
+    End Sub
+
 End Class
