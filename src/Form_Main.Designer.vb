@@ -138,13 +138,13 @@ Partial Class Form_Main
         '
         Me.txtUserName.Location = New System.Drawing.Point(90, 70)
         Me.txtUserName.Name = "txtUserName"
-        Me.txtUserName.Size = New System.Drawing.Size(200, 20)
+        Me.txtUserName.Size = New System.Drawing.Size(160, 20)
         Me.txtUserName.TabIndex = 8
         '
         'Label_Password
         '
         Me.Label_Password.AutoSize = True
-        Me.Label_Password.Location = New System.Drawing.Point(310, 73)
+        Me.Label_Password.Location = New System.Drawing.Point(262, 73)
         Me.Label_Password.Name = "Label_Password"
         Me.Label_Password.Size = New System.Drawing.Size(53, 13)
         Me.Label_Password.TabIndex = 9
@@ -152,9 +152,9 @@ Partial Class Form_Main
         '
         'txtPassword
         '
-        Me.txtPassword.Location = New System.Drawing.Point(370, 70)
+        Me.txtPassword.Location = New System.Drawing.Point(320, 70)
         Me.txtPassword.Name = "txtPassword"
-        Me.txtPassword.Size = New System.Drawing.Size(200, 20)
+        Me.txtPassword.Size = New System.Drawing.Size(160, 20)
         Me.txtPassword.TabIndex = 10
         Me.txtPassword.UseSystemPasswordChar = True
         '
