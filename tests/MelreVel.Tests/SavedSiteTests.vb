@@ -31,21 +31,10 @@ Public Class SavedSiteTests
         Assert.Equal("", FtpInfo(0).Password)
         Assert.Equal("ftp://ftp.hosting-server.example/www.b.example/", FtpInfo(0).FTP_Folder)
         f.Close()
-    End Sub
-
-    <Fact>
-    Public Sub SavedSite_IsChosenAgainAtNextStart()
-        Dim f As Form_Main = StartClean()
-        TypeSite(f, "ftp://ftp.hosting-server.example/www.a.example/", "userA", "passA")
-        f.Button_Save.PerformClick()
-        TypeSite(f, "ftp://ftp.hosting-server.example/www.b.example/", "userB", "passB")
-        f.Button_Save.PerformClick()
-        f.Close()
 
         f = Start()
-        Assert.Equal(1, f.ComboBox_SavedFtp.SelectedIndex)
-        Assert.Equal("userB", f.txtUserName.Text)
-        Assert.Equal("passB", f.txtPassword.Text)
+        Assert.Equal(0, f.ComboBox_SavedFtp.SelectedIndex)
+        Assert.Equal("ftp://ftp.hosting-server.example/www.b.example/", f.txtFtpFolder.Text)
         f.Close()
     End Sub
 

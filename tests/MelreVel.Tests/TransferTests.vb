@@ -69,44 +69,41 @@ Public Class TransferTests
         f.Close()
     End Sub
 
-    <Fact>
-    Public Sub Download_ByHttp_ShowsProgress()
+    ''' <summary>Downloads a listed file by HTTP from a slow web folder; each progress text goes to onProgress.</summary>
+    Private Function DownloadByHttp(data As Byte(), onProgress As Action(Of Form_Main), ByRef downloaded As String) As Form_Main
         Dim local As String = Nothing
         Dim f As Form_Main = StartOn(NewServerFolder(local))
         File.WriteAllBytes(Path.Combine(local, "web.bin"), New Byte(9) {})
         f.Button_List.PerformClick()
         SelectRow(f, "web.bin")
         Dim url As String = Nothing
-        Using ServeSlowly(RandomBytes(100000), url)
+        Dim destination As String = TempFolder()
+        Using ServeSlowly(data, url)
             f.txtHttpFolder.Text = url
-            Dim shown As New List(Of String)
-            AddHandler f.Label_Progress.TextChanged, Sub() shown.Add(f.Label_Progress.Text)
-            Dim destination As String = TempFolder()
+            AddHandler f.Label_Progress.TextChanged, Sub() onProgress(f)
             f.DownloadSelected(destination & "\")
-            Assert.Equal(RandomBytes(100000), File.ReadAllBytes(Path.Combine(destination, "web.bin")))
-            Assert.Contains(shown, Function(t) t.Contains(" %") AndAlso t.Contains("kbps"))
-            Assert.Equal("", f.Label_Progress.Text)
-            Assert.Equal(0, f.ProgressBar_Download.Value)
         End Using
+        downloaded = Path.Combine(destination, "web.bin")
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub Download_ByHttp_ShowsProgress()
+        Dim shown As New List(Of String)
+        Dim downloaded As String = Nothing
+        Dim f As Form_Main = DownloadByHttp(RandomBytes(100000), Sub(form) shown.Add(form.Label_Progress.Text), downloaded)
+        Assert.Equal(RandomBytes(100000), File.ReadAllBytes(downloaded))
+        Assert.Contains(shown, Function(t) t.Contains(" %") AndAlso t.Contains("kbps"))
+        Assert.Equal("", f.Label_Progress.Text)
+        Assert.Equal(0, f.ProgressBar_Download.Value)
         f.Close()
     End Sub
 
     <Fact>
     Public Sub Download_AbortedFromProgress_LeavesShorterFile()
-        Dim local As String = Nothing
-        Dim f As Form_Main = StartOn(NewServerFolder(local))
-        File.WriteAllBytes(Path.Combine(local, "big.bin"), New Byte(9) {})
-        f.Button_List.PerformClick()
-        SelectRow(f, "big.bin")
-        Dim url As String = Nothing
-        Using ServeSlowly(RandomBytes(400000), url)
-            f.txtHttpFolder.Text = url
-            AddHandler f.Label_Progress.TextChanged, Sub() If f.Label_Progress.Text <> "" Then f.Button_Abort.PerformClick()
-            Dim destination As String = TempFolder()
-            f.DownloadSelected(destination & "\")
-            Dim length As Long = New FileInfo(Path.Combine(destination, "big.bin")).Length
-            Assert.InRange(length, 1, 399999)
-        End Using
+        Dim downloaded As String = Nothing
+        Dim f As Form_Main = DownloadByHttp(RandomBytes(400000), Sub(form) If form.Label_Progress.Text <> "" Then form.Button_Abort.PerformClick(), downloaded)
+        Assert.InRange(New FileInfo(downloaded).Length, 1, 399999)
         f.Close()
     End Sub
 
