@@ -7,7 +7,7 @@ export MELREVEL_FTP_ROOT=$FTP_ROOT MONO_IOMAP=all LD_LIBRARY_PATH="$NATIVE${LD_L
 
 build_stubs() {
     mkdir -p "$NATIVE"
-    for lib in shell32.dll shlwapi.dll libuser32.so; do
+    for lib in shell32.dll shlwapi.dll libuser32.so user32.DLL user32.dll kernel32.dll; do
         gcc -shared -fPIC -O2 -o "$NATIVE/$lib" "$ROOT/stubs/native/winapi.c" -l:libgdiplus.so.0 || return 1
     done
 }

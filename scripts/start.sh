@@ -5,7 +5,7 @@ set -e
 source "$(dirname "$0")/common.sh"
 build_stubs
 point_ftp_host
-mkdir -p "$FTP_ROOT/www.mysite.example"
+mkdir -p "$FTP_ROOT/www.mysite.example" "$HOME/Desktop"
 start_ftp_server
 /usr/bin/python3 -m http.server 8080 --bind 127.0.0.1 --directory "$FTP_ROOT" >/tmp/melrevel-web.log 2>&1 &
 WEB_PID=$!

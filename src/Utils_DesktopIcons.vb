@@ -79,7 +79,7 @@ Module Utils_DesktopIcons
     Private Declare Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As UInt32, ByVal bInheritHandle As Boolean, ByVal dwProcessId As UInt32) As IntPtr
     Private Declare Auto Function SendMessage Lib "user32.DLL" (ByVal hWnd As IntPtr, ByVal Msg As UInt32, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Private Declare Auto Function FindWindow Lib "user32.DLL" (ByVal lpszClass As String, ByVal lpszWindow As String) As IntPtr
-    Private Declare Auto Function FindWindowEx Lib "user32.DLL" (ByVal hwndParent As IntPtr, ByVal hwndChildAfter As IntPtr, ByVal lpszClass As String, ByVal lpszWindow As String) As IntPtr
+    Private Declare Auto Function FindWindowEx Lib "user32.DLL" (ByVal hwndParent As IntPtr, ByVal hwndChildAfter As IntPtr, ByVal lpszClass As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpszWindow As String) As IntPtr
     Private Declare Function GetWindowThreadProcessId Lib "user32.dll" (ByVal hWnd As IntPtr, ByRef dwProcessId As UInt32) As UInt32
 
     ' _________________________________________________________________________

@@ -79,13 +79,13 @@ Module Utils_UsefulFunctions
 
 #Region "  Check if the selected file\folder comes from the desktop"
     Private Declare Function FindWindow Lib "user32" Alias _
-    "FindWindowA" (ByVal lpClassName As String, ByVal _
+    "FindWindowA" (ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal _
     lpWindowName As String) As Integer
 
     Private Declare Function FindWindowEx Lib "user32" Alias _
     "FindWindowExA" (ByVal hWndParent As Integer, ByVal _
     hWndChildAfter As Integer, ByVal lpClassName As String, _
-    ByVal lpWindowName As String) As Integer
+    <MarshalAs(UnmanagedType.LPStr)> ByVal lpWindowName As String) As Integer
 
     Private Declare Function GetParent Lib "user32" (ByVal hwnd As Integer) As Integer
     Private Declare Function WindowFromPoint Lib "user32" (ByVal x As Integer, ByVal y As Integer) As Integer

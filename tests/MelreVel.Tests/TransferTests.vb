@@ -69,6 +69,11 @@ Public Class TransferTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub DropDestination_OutsideTheWindow_IsTheDesktop()
+        Assert.Equal(GetDesktopPath(), Get_DropDestinationPath())
+    End Sub
+
     ''' <summary>Downloads a listed file by HTTP from a slow web folder; each progress text goes to onProgress.</summary>
     Private Function DownloadByHttp(data As Byte(), onProgress As Action(Of Form_Main), ByRef downloaded As String) As Form_Main
         Dim local As String = Nothing
