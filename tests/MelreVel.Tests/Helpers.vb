@@ -48,9 +48,13 @@ Module Helpers
         Return f.ListView_Files.Items.Cast(Of ListViewItem)().Select(Function(r) r.Text).ToArray()
     End Function
 
+    Friend Function Row(f As Form_Main, name As String) As ListViewItem
+        Return f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = name)
+    End Function
+
     Friend Sub SelectRow(f As Form_Main, name As String)
         f.ListView_Files.SelectedItems.Clear()
-        f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = name).Selected = True
+        Row(f, name).Selected = True
     End Sub
 
 End Module

@@ -19,11 +19,11 @@ Public Class RemoteFolderTests
         f.Button_List.PerformClick()
         Assert.Equal({"a10.txt", "a2.txt", "b.dat", "c10", "sub"}, RowNames(f).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray())
         Assert.Equal("2 Folders / 3 Files", f.GroupBox_Advancement.Text)
-        Dim subRow As ListViewItem = f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = "sub")
+        Dim subRow As ListViewItem = Row(f, "sub")
         Assert.Equal("dir", subRow.SubItems(2).Text)
         Assert.Equal("", subRow.SubItems(1).Text)
         Assert.True(f.ImageList_Icons.Images.ContainsKey(subRow.ImageKey))
-        Assert.Equal("12 KB", f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = "a10.txt").SubItems(1).Text)
+        Assert.Equal("12 KB", Row(f, "a10.txt").SubItems(1).Text)
 
         SelectRow(f, "sub")
         f.ListView_Files_DoubleClick(f.ListView_Files, EventArgs.Empty)
@@ -79,7 +79,7 @@ Public Class RemoteFolderTests
         Assert.Contains("renamed.dat", RowNames(f))
 
         SelectRow(f, "a2.txt")
-        f.ListView_Files.Items.Cast(Of ListViewItem)().First(Function(r) r.Text = "sub").Selected = True
+        Row(f, "sub").Selected = True
         f.DeleteSelected()
         Assert.False(File.Exists(Path.Combine(local, "a2.txt")))
         Assert.False(Directory.Exists(Path.Combine(local, "sub")))
