@@ -9,6 +9,7 @@ Public Class FileIcons
     '###############################################################
     'API and its constants and Structures
     Private Declare Function SHGetFileInfo Lib "shell32.dll" Alias "SHGetFileInfoA" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As Integer
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     ''' <summary>
     ''' The flags are combined with Or. SHGFI_LARGEICON is 0, so getIcon and getLargeIcon return the
@@ -54,9 +55,11 @@ Public Class FileIcons
         oIcon = Nothing
         Try
             ' If the call fails, hIcon stays zero and Icon.FromHandle throws; the exception is
-            ' caught and Nothing is returned.
+            ' caught and Nothing is returned. The returned icon is a copy that owns its handle,
+            ' so the shell's handle is destroyed at once.
             SHGetFileInfo(sFileName, FILE_ATTRIBUTE_NORMAL, oFileInfo, Marshal.SizeOf(oFileInfo), uFlags)
-            oIcon = System.Drawing.Icon.FromHandle(oFileInfo.hIcon)
+            oIcon = System.Drawing.Icon.FromHandle(oFileInfo.hIcon).Clone()
+            DestroyIcon(oFileInfo.hIcon)
         Catch
         End Try
         Return oIcon
@@ -78,8 +81,9 @@ Public Class FileIcons
         Dim nRet As Integer
         nRet = SHGetFileInfo(sFileName, FILE_ATTRIBUTE_DIRECTORY, oFileInfo, Marshal.SizeOf(oFileInfo), uFlags)
         ' Unlike _getIcon there is no Try here, so a failed lookup throws from FromHandle to the
-        ' caller.
-        Return System.Drawing.Icon.FromHandle(oFileInfo.hIcon)
+        ' caller. As there, a copy is returned and the shell's handle is destroyed.
+        _getFolderIcon = System.Drawing.Icon.FromHandle(oFileInfo.hIcon).Clone()
+        DestroyIcon(oFileInfo.hIcon)
     End Function
 
 End Class

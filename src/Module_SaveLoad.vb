@@ -338,21 +338,25 @@ Module Module_SaveLoad
         Dim FilePath As String = My.Application.Info.DirectoryPath & "\FtpInfo.txt"
         File_KillFile(FilePath)
         Dim FileNum As Integer = FreeFile()
-        FileOpen(FileNum, FilePath, OpenMode.Output)
-        For i As Integer = 0 To FtpInfo.GetLength(0) - 1
-            PrintLine(FileNum, "==========================================================================")
-            PrintLine(FileNum, "FTP INFO")
-            PrintLine(FileNum, "==========================================================================")
-            ' Values follow a TAB padding and are trimmed again on load, so leading and trailing
-            ' spaces in a value are not kept. A value containing "=" survives, because only the
-            ' first "=" splits the line.
-            PrintLine(FileNum, "FTP_Folder=", TAB(20), FtpInfo(i).FTP_Folder)
-            PrintLine(FileNum, "UserName=", TAB(20), FtpInfo(i).UserName)
-            PrintLine(FileNum, "Password=", TAB(20), FtpInfo(i).Password)
-            PrintLine(FileNum, "HTTP_Folder=", TAB(20), FtpInfo(i).HTTP_Folder)
-            PrintLine(FileNum, "AutomaticPath=", TAB(20), BoolToStr(FtpInfo(i).AutoHttpPath))
-            PrintLine(FileNum, "")
-        Next
+        Try
+            FileOpen(FileNum, FilePath, OpenMode.Output)
+            For i As Integer = 0 To FtpInfo.GetLength(0) - 1
+                PrintLine(FileNum, "==========================================================================")
+                PrintLine(FileNum, "FTP INFO")
+                PrintLine(FileNum, "==========================================================================")
+                ' Values follow a TAB padding and are trimmed again on load, so leading and trailing
+                ' spaces in a value are not kept. A value containing "=" survives, because only the
+                ' first "=" splits the line.
+                PrintLine(FileNum, "FTP_Folder=", TAB(20), FtpInfo(i).FTP_Folder)
+                PrintLine(FileNum, "UserName=", TAB(20), FtpInfo(i).UserName)
+                PrintLine(FileNum, "Password=", TAB(20), FtpInfo(i).Password)
+                PrintLine(FileNum, "HTTP_Folder=", TAB(20), FtpInfo(i).HTTP_Folder)
+                PrintLine(FileNum, "AutomaticPath=", TAB(20), BoolToStr(FtpInfo(i).AutoHttpPath))
+                PrintLine(FileNum, "")
+            Next
+        Catch
+            MsgBox("Error writing the file: ""FtpInfo.txt""")
+        End Try
         FileClose(FileNum)
     End Sub
     '-----------------------------------------------------------------------------
@@ -362,11 +366,11 @@ Module Module_SaveLoad
         Dim index As Integer
         Dim FilePath As String = My.Application.Info.DirectoryPath & "\FtpInfo.txt"
         If FileExists(FilePath) Then
+            Dim FileNum As Integer = FreeFile()
             Try
                 ' The list is replaced only when the file exists; otherwise FtpInfo keeps whatever
                 ' it held before.
                 FtpInfo = New FtpInfo_Struct() {}
-                Dim FileNum As Integer = FreeFile()
                 FileOpen(FileNum, FilePath, OpenMode.Input)
                 While Not EOF(FileNum)
                     Dim S As String = Trim(LineInput(FileNum))
@@ -394,6 +398,7 @@ Module Module_SaveLoad
                 End While
                 FileClose(FileNum)
             Catch
+                FileClose(FileNum)
                 MsgBox("Error reading the file: ""FtpInfo.txt""")
             End Try
         End If

@@ -77,7 +77,7 @@ Module Utils_DesktopIcons
     Private Declare Function WriteProcessMemory Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal lpBaseAddress As IntPtr, ByVal lpBuffer As IntPtr, ByVal nSize As Integer, ByRef vNumberOfBytesRead As UInt32) As Boolean
     Private Declare Function ReadProcessMemory Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal lpBaseAddress As IntPtr, ByVal lpBuffer As IntPtr, ByVal nSize As Integer, ByRef vNumberOfBytesRead As UInt32) As Boolean
     Private Declare Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As UInt32, ByVal bInheritHandle As Boolean, ByVal dwProcessId As UInt32) As IntPtr
-    Private Declare Auto Function SendMessage Lib "user32.DLL" (ByVal hWnd As IntPtr, ByVal Msg As UInt32, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Declare Auto Function SendMessage Lib "user32.DLL" (ByVal hWnd As IntPtr, ByVal Msg As UInt32, ByVal wParam As Integer, ByVal lParam As IntPtr) As Integer
     Private Declare Auto Function FindWindow Lib "user32.DLL" (ByVal lpszClass As String, ByVal lpszWindow As String) As IntPtr
     Private Declare Auto Function FindWindowEx Lib "user32.DLL" (ByVal hwndParent As IntPtr, ByVal hwndChildAfter As IntPtr, ByVal lpszClass As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpszWindow As String) As IntPtr
     Private Declare Function GetWindowThreadProcessId Lib "user32.dll" (ByVal hWnd As IntPtr, ByRef dwProcessId As UInt32) As UInt32
@@ -87,7 +87,7 @@ Module Utils_DesktopIcons
     '
     Friend Function GetDesktopIcons() As IconParams()
         Dim ItemCount As Integer
-        Dim Bytes(255) As Byte
+        Dim Bytes(511) As Byte
         Dim pid As UInt32, iBytes As UInt32
         Dim LVI(0) As LVITEM
         Dim PLVI As IntPtr
@@ -120,6 +120,11 @@ Module Utils_DesktopIcons
         ' One 4096-byte page holds an LVITEM followed by the text buffer; the position and
         ' rectangle steps reuse the start of the same page.
         PLVI = VirtualAllocEx(Attach, IntPtr.Zero, 4096, MEM_COMMIT Or MEM_RESERVE, PAGE_READWRITE)
+        ' The local arrays stay pinned while their addresses are used, so the collector cannot
+        ' move them between taking the address and the copy.
+        Dim PinLVI As GCHandle = GCHandle.Alloc(LVI, GCHandleType.Pinned)
+        Dim PinBytes As GCHandle = GCHandle.Alloc(Bytes, GCHandleType.Pinned)
+        Dim PinPPC, PinRVI As GCHandle
 
         Try
 
@@ -127,36 +132,43 @@ Module Utils_DesktopIcons
                 LVI(0).mask = LVIF_TEXT
                 LVI(0).iItem = Index
                 LVI(0).iSubItem = 0
-                LVI(0).cchTextMax = Bytes.Length
+                ' The limit is in UTF-16 characters, two bytes each, so the name and its null
+                ' fit in the bytes read back below.
+                LVI(0).cchTextMax = Bytes.Length \ 2
                 ' The text buffer begins right after the LVITEM in the remote page, so the list
                 ' view writes the name where the read below expects it.
-                LVI(0).pszText = CType(CInt(PLVI) + Marshal.SizeOf(GetType(LVITEM)), IntPtr)
+                LVI(0).pszText = PLVI + Marshal.SizeOf(GetType(LVITEM))
                 ' The structure must be copied into the remote page before the message, because
                 ' the list view reads mask, cchTextMax and pszText from there.
                 WriteProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(LVI, 0), Marshal.SizeOf(GetType(LVITEM)), iBytes)
-                SendMessage(hWnddef, LVM_GETITEMW, Index, CInt(PLVI.ToInt32))
-                ReadProcessMemory(Attach, CType(CInt(PLVI) + Marshal.SizeOf(GetType(LVITEM)), IntPtr), Marshal.UnsafeAddrOfPinnedArrayElement(Bytes, 0), Bytes.Length, iBytes)
+                SendMessage(hWnddef, LVM_GETITEMW, Index, PLVI)
+                ReadProcessMemory(Attach, PLVI + Marshal.SizeOf(GetType(LVITEM)), Marshal.UnsafeAddrOfPinnedArrayElement(Bytes, 0), Bytes.Length, iBytes)
                 ' iBytes is the count actually read, so only that many bytes are decoded as
                 ' UTF-16; the name is then cut at its first null character.
                 GetDesktopIcons(Index).IconName = System.Text.Encoding.Unicode.GetString(Bytes, 0, CInt(iBytes))
                 Buffer = InStr(GetDesktopIcons(Index).IconName, vbNullChar)
                 If Buffer > 0 Then GetDesktopIcons(Index).IconName = Microsoft.VisualBasic.Left(GetDesktopIcons(Index).IconName, Buffer - 1)
+                GetDesktopIcons(Index).IconState = SendMessage(hWnddef, LVM_GETITEMSTATE, Index, CInt(LVIS_FOCUSED Or LVIS_SELECTED Or LVIS_CUT Or LVIS_DROPHILITED))
 
                 ' icon location
-                SendMessage(hWnddef, LVM_GETITEMPOSITION, Index, PLVI.ToInt32)
+                SendMessage(hWnddef, LVM_GETITEMPOSITION, Index, PLVI)
                 ReDim PPC(0)
+                PinPPC = GCHandle.Alloc(PPC, GCHandleType.Pinned)
                 ReadProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(PPC, 0), Marshal.SizeOf(GetType(Point)), iBytes)
+                PinPPC.Free()
                 GetDesktopIcons(Index).IconLocation = PPC(0)
 
                 ' icon rectangle
                 ReDim RVI(0)
+                PinRVI = GCHandle.Alloc(RVI, GCHandleType.Pinned)
                 ' LVM_GETITEMRECT reads the rectangle kind from the Left field on input, so it
                 ' must be written to the page before sending. LVIR_SELECTBOUNDS covers both icon
                 ' and label.
                 RVI(0).Left = LVIR_SELECTBOUNDS
                 WriteProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(RVI, 0), Marshal.SizeOf(GetType(RECTAPI)), iBytes)
-                SendMessage(hWnddef, LVM_GETITEMRECT, Index, PLVI.ToInt32)
+                SendMessage(hWnddef, LVM_GETITEMRECT, Index, PLVI)
                 ReadProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(RVI, 0), Marshal.SizeOf(GetType(RECTAPI)), iBytes)
+                PinRVI.Free()
                 ' Edges become size: Left 10 and Right 85 give Width 75.
                 GetDesktopIcons(Index).IconRect.X = RVI(0).Left
                 GetDesktopIcons(Index).IconRect.Y = RVI(0).Top
@@ -167,6 +179,10 @@ Module Utils_DesktopIcons
 
         Finally
             '
+            If PinPPC.IsAllocated Then PinPPC.Free()
+            If PinRVI.IsAllocated Then PinRVI.Free()
+            PinLVI.Free()
+            PinBytes.Free()
             VirtualFreeEx(Attach, PLVI, 0, MEM_RELEASE)
             CloseHandle(Attach)
 

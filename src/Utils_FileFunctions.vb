@@ -13,9 +13,13 @@ Module Utils_FileFunctions
     Friend Function GetPath(ByVal str As String) As String
         Try
             ' GetDirectoryName drops the last piece and returns no trailing backslash, so one is
-            ' added: "E:\ROOT\a.txt" gives "E:\ROOT\". On invalid path characters it throws and
-            ' the input is returned unchanged.
-            Return Path.GetDirectoryName(str)&"\"
+            ' added: "E:\ROOT\a.txt" gives "E:\ROOT\". A name with no folder gives "", and a root,
+            ' where GetDirectoryName returns Nothing, is returned as it is. On invalid path
+            ' characters it throws and the input is returned unchanged.
+            Dim folder As String = Path.GetDirectoryName(str)
+            If folder Is Nothing Then Return str
+            If folder = "" OrElse folder.EndsWith("\") Then Return folder
+            Return folder & "\"
         Catch
             Return str
         End Try
@@ -95,13 +99,14 @@ Module Utils_FileFunctions
         If Not FolderExists(FolderName) Then
             ' The trailing backslash lets the loop reach the last piece too. "C:\A\B" checks
             ' "C:\", "C:\A\" and "C:\A\B\" in that order, so parents are created first. Existing
-            ' folders get their attributes set to Archive, and a failing step is skipped.
+            ' folders get the Archive attribute added to the ones they have, and a failing step is
+            ' skipped.
             If Right(FolderName, 1) <> "\" Then FolderName = FolderName & "\"
             Dim pos As Integer = InStr(1, FolderName, "\")
             Do While pos > 0
                 Dim FolderPart As String = Left(FolderName, pos)
                 If FolderExists(FolderPart) Then
-                    File.SetAttributes(FolderPart, FileAttributes.Archive)
+                    File.SetAttributes(FolderPart, File.GetAttributes(FolderPart) Or FileAttributes.Archive)
                 Else
                     My.Computer.FileSystem.CreateDirectory(FolderPart)
                 End If

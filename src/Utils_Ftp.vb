@@ -129,7 +129,7 @@ Module Utils_FTP
                 ftp.Encoding = Encoding.UTF8
                 ' Overwrite replaces an existing remote file, and True creates any missing remote
                 ' folders. FtpVerify.None skips checking the uploaded file.
-                Dim status As FluentFTP.FtpStatus = ftp.UploadFile(LocalFile, ftpPath, FluentFTP.FtpRemoteExists.Overwrite, True, FluentFTP.FtpVerify.None, Nothing)
+                Dim status As FluentFTP.FtpStatus = ftp.UploadFile(LocalFile, ftpPath, FluentFTP.FtpRemoteExists.Overwrite, True, FluentFTP.FtpVerify.None, FtpProgressTo(Callback))
                 ' A status other than Success does not throw, so it is reported here, separately
                 ' from exceptions.
                 If status <> FluentFTP.FtpStatus.Success Then
@@ -163,7 +163,7 @@ Module Utils_FTP
             Using ftp As New FluentFTP.FtpClient("ftp.hosting-server.example", UserName, Password)
                 ftp.Encoding = Encoding.UTF8
                 ' An existing local file with the same name is overwritten.
-                Dim status As FluentFTP.FtpStatus = ftp.DownloadFile(LocalFile, ftpPath, FluentFTP.FtpLocalExists.Overwrite, FluentFTP.FtpVerify.None, Nothing)
+                Dim status As FluentFTP.FtpStatus = ftp.DownloadFile(LocalFile, ftpPath, FluentFTP.FtpLocalExists.Overwrite, FluentFTP.FtpVerify.None, FtpProgressTo(Callback))
                 If status <> FluentFTP.FtpStatus.Success Then
                     MsgBox("Download failed with status: " & status.ToString())
                 End If
@@ -175,10 +175,18 @@ Module Utils_FTP
             End If
             MsgBox(msg)
         End Try
+        ' As after an HTTP download, one last callback with progress 0 marks the end.
+        If Callback IsNot Nothing Then Callback(New ProgressParams)
         Application.UseWaitCursor = False
         Cursor.Current = Cursors.Default
         Working = False
     End Sub
+
+    ' Hands FluentFTP's progress reports on to a ProgressCallBack; Nothing when there is none.
+    Private Function FtpProgressTo(Callback As ProgressCallBack) As Action(Of FluentFTP.FtpProgress)
+        If Callback Is Nothing Then Return Nothing
+        Return Sub(p) Callback(New ProgressParams With {.progress = p.Progress, .bytesTransferred = p.TransferredBytes, .kbps = 0.008 * p.TransferSpeed, .secondsRemaining = p.ETA.TotalSeconds})
+    End Function
 
 
     '' #########################################################################

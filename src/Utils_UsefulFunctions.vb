@@ -9,10 +9,10 @@ Module Utils_UsefulFunctions
 
     Friend Function FormatSeconds(seconds As Double) As String
         If seconds >= 3600 Then
-            ' The seconds are turned into a fraction of a day. For example, 5400 s is 0.0625 day,
-            ' shown as "01:30:00".
-            Dim td As Date = Date.FromOADate(seconds / 86400)
-            Return td.ToString("hh:mm:ss")
+            ' Hours are counted in full, past 12 and past whole days. For example, 5400 s is
+            ' shown as "01:30:00" and 26 hours as "26:00:00".
+            Dim td As TimeSpan = TimeSpan.FromSeconds(seconds)
+            Return Int(td.TotalHours).ToString("00") & td.ToString("\:mm\:ss")
         End If
         If seconds >= 60 Then
             Dim td As Date = Date.FromOADate(seconds / 86400)
@@ -150,7 +150,7 @@ Module Utils_UsefulFunctions
                         url = Mid(url, 6)                                            ' trim off file:
                         Dim fn As String = url.Replace("/", "\")                   ' replace / with '\'
                         If fn.StartsWith("\\\") Then fn = Mid(fn, 4)
-                        fn = fn.Replace("%20", " ")     ' remove %20 and replace with space
+                        fn = Uri.UnescapeDataString(fn)     ' decode %20, %23, %C3%A8 and the other escapes
                         Return fn & "\"
                     Else
                         Return ""

@@ -3,7 +3,8 @@
  * Built with gcc into shell32.dll, shlwapi.dll, libuser32.so, user32.DLL, user32.dll and
  * kernel32.dll, the names that Mono probes for; there is no Windows shell or window manager here.
  *   StrCmpLogicalW  natural compare: digit runs by value, the rest case-insensitive.
- *   SHGetFileInfoA  a blank 16x16 (small) or 32x32 icon made with libgdiplus.
+ *   SHGetFileInfoA  a blank 16x16 (small) or 32x32 icon made with libgdiplus;
+ *   DestroyIcon     frees it.
  *   GetAsyncKeyState, WindowFromPoint, FindWindowA, FindWindowExA, GetParent, SendMessageA,
  *   GetWindowThreadProcessId, OpenProcess, VirtualAllocEx, VirtualFreeEx, CloseHandle:
  *   "nothing" (0). So the window under the pointer (0) is the desktop list view (0), which
@@ -63,12 +64,14 @@ intptr_t SHGetFileInfoA(const char *path, int attributes, SHFILEINFOA *info, int
     return info->hIcon != NULL;
 }
 
+int DestroyIcon(void *hicon) { return hicon && GdipDisposeImage(hicon) == 0; }
+
 int16_t GetAsyncKeyState(int32_t key) { (void)key; return 0; }
 int32_t WindowFromPoint(int32_t x, int32_t y) { (void)x; (void)y; return 0; }
 int32_t FindWindowA(const char *cls, const char *name) { (void)cls; (void)name; return 0; }
 int32_t FindWindowExA(int32_t parent, int32_t after, const char *cls, const char *name) { (void)parent; (void)after; (void)cls; (void)name; return 0; }
 int32_t GetParent(int32_t hwnd) { (void)hwnd; return 0; }
-int32_t SendMessageA(intptr_t hwnd, uint32_t msg, int32_t wparam, int32_t lparam) { (void)hwnd; (void)msg; (void)wparam; (void)lparam; return 0; }
+int32_t SendMessageA(intptr_t hwnd, uint32_t msg, int32_t wparam, intptr_t lparam) { (void)hwnd; (void)msg; (void)wparam; (void)lparam; return 0; }
 uint32_t GetWindowThreadProcessId(intptr_t hwnd, uint32_t *pid) { (void)hwnd; if (pid) *pid = 0; return 0; }
 intptr_t OpenProcess(uint32_t access, int inherit, uint32_t pid) { (void)access; (void)inherit; (void)pid; return 0; }
 intptr_t VirtualAllocEx(intptr_t process, intptr_t address, uint32_t size, uint32_t type, uint32_t protect) { (void)process; (void)address; (void)size; (void)type; (void)protect; return 0; }

@@ -19,6 +19,19 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub FormatSeconds_CountsHoursPastTwelveAndDays()
+        Assert.Equal("01:30:00", FormatSeconds(5400))
+        Assert.Equal("13:00:00", FormatSeconds(13 * 3600))
+        Assert.Equal("26:00:05", FormatSeconds(26 * 3600 + 5))
+    End Sub
+
+    <Fact>
+    Public Sub GetPath_NameWithoutFolderOrRoot()
+        Assert.Equal("", GetPath("a.txt"))
+        Assert.Equal("/", GetPath("/"))
+    End Sub
+
+    <Fact>
     Public Sub FtpInfo_ValueWithEqualSignSurvivesSaveAndLoad()
         Dim f As Form_Main = StartClean()
         FtpInfo = New FtpInfo_Struct() {New FtpInfo_Struct With {.FTP_Folder = "ftp://h/www.x.example/", .UserName = "u", .Password = "p=q==", .AutoHttpPath = True}}
