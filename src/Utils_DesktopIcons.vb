@@ -92,30 +92,22 @@ Module Utils_DesktopIcons
         Dim LVI(0) As LVITEM
         Dim PLVI As IntPtr
         Dim RVI() As RECTAPI
-        Dim PRVI As IntPtr
-        Dim hWnddef As IntPtr, hWndLV As IntPtr, hWnd As IntPtr
-        Dim sDef As String, sLVstring As String
-        Dim Attach As IntPtr, Buffer As Integer
-        Dim PPC() As Point, PPCPTR As IntPtr
+        Dim hWndLV As IntPtr
+        Dim Attach As IntPtr, NullPos As Integer
+        Dim PPC() As Point
 
         ' The desktop list view is found by walking Progman, then its SHELLDLL_DefView child, then
         ' the SysListView32 child titled FolderView; each FindWindowEx searches the children of
         ' the previous handle.
-        sDef = "Progman"
-        sLVstring = "Program Manager"
-        hWnddef = FindWindow(sDef, sLVstring)
-        sDef = "SHELLDLL_DefView"
-        sLVstring = Nothing
-        hWnddef = FindWindowEx(hWnddef, Nothing, sDef, sLVstring)
-        sDef = "SysListView32"
-        sLVstring = "FolderView"
-        hWnddef = FindWindowEx(hWnddef, Nothing, sDef, sLVstring)
-        ItemCount = SendMessage(hWnddef, LVM_GETITEMCOUNT, CInt(0), CInt(0))
+        hWndLV = FindWindow("Progman", "Program Manager")
+        hWndLV = FindWindowEx(hWndLV, Nothing, "SHELLDLL_DefView", Nothing)
+        hWndLV = FindWindowEx(hWndLV, Nothing, "SysListView32", "FolderView")
+        ItemCount = SendMessage(hWndLV, LVM_GETITEMCOUNT, 0, 0)
         ' With zero items this gives an empty array, the loop does not run, and the cursor lookups
         ' return "".
         ReDim GetDesktopIcons(ItemCount - 1)
 
-        GetWindowThreadProcessId(hWnddef, pid)
+        GetWindowThreadProcessId(hWndLV, pid)
         Attach = OpenProcess(PROCESS_VM_OPERATION Or PROCESS_VM_READ Or PROCESS_VM_WRITE, False, pid)
         ' One 4096-byte page holds an LVITEM followed by the text buffer; the position and
         ' rectangle steps reuse the start of the same page.
@@ -141,17 +133,17 @@ Module Utils_DesktopIcons
                 ' The structure must be copied into the remote page before the message, because
                 ' the list view reads mask, cchTextMax and pszText from there.
                 WriteProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(LVI, 0), Marshal.SizeOf(GetType(LVITEM)), iBytes)
-                SendMessage(hWnddef, LVM_GETITEMW, Index, PLVI)
+                SendMessage(hWndLV, LVM_GETITEMW, Index, PLVI)
                 ReadProcessMemory(Attach, PLVI + Marshal.SizeOf(GetType(LVITEM)), Marshal.UnsafeAddrOfPinnedArrayElement(Bytes, 0), Bytes.Length, iBytes)
                 ' iBytes is the count actually read, so only that many bytes are decoded as
                 ' UTF-16; the name is then cut at its first null character.
                 GetDesktopIcons(Index).IconName = System.Text.Encoding.Unicode.GetString(Bytes, 0, CInt(iBytes))
-                Buffer = InStr(GetDesktopIcons(Index).IconName, vbNullChar)
-                If Buffer > 0 Then GetDesktopIcons(Index).IconName = Microsoft.VisualBasic.Left(GetDesktopIcons(Index).IconName, Buffer - 1)
-                GetDesktopIcons(Index).IconState = SendMessage(hWnddef, LVM_GETITEMSTATE, Index, CInt(LVIS_FOCUSED Or LVIS_SELECTED Or LVIS_CUT Or LVIS_DROPHILITED))
+                NullPos = InStr(GetDesktopIcons(Index).IconName, vbNullChar)
+                If NullPos > 0 Then GetDesktopIcons(Index).IconName = Microsoft.VisualBasic.Left(GetDesktopIcons(Index).IconName, NullPos - 1)
+                GetDesktopIcons(Index).IconState = SendMessage(hWndLV, LVM_GETITEMSTATE, Index, CInt(LVIS_FOCUSED Or LVIS_SELECTED Or LVIS_CUT Or LVIS_DROPHILITED))
 
                 ' icon location
-                SendMessage(hWnddef, LVM_GETITEMPOSITION, Index, PLVI)
+                SendMessage(hWndLV, LVM_GETITEMPOSITION, Index, PLVI)
                 ReDim PPC(0)
                 PinPPC = GCHandle.Alloc(PPC, GCHandleType.Pinned)
                 ReadProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(PPC, 0), Marshal.SizeOf(GetType(Point)), iBytes)
@@ -166,7 +158,7 @@ Module Utils_DesktopIcons
                 ' and label.
                 RVI(0).Left = LVIR_SELECTBOUNDS
                 WriteProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(RVI, 0), Marshal.SizeOf(GetType(RECTAPI)), iBytes)
-                SendMessage(hWnddef, LVM_GETITEMRECT, Index, PLVI)
+                SendMessage(hWndLV, LVM_GETITEMRECT, Index, PLVI)
                 ReadProcessMemory(Attach, PLVI, Marshal.UnsafeAddrOfPinnedArrayElement(RVI, 0), Marshal.SizeOf(GetType(RECTAPI)), iBytes)
                 PinRVI.Free()
                 ' Edges become size: Left 10 and Right 85 give Width 75.
