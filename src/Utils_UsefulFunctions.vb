@@ -15,13 +15,11 @@ Module Utils_UsefulFunctions
             Return Int(td.TotalHours).ToString("00") & td.ToString("\:mm\:ss")
         End If
         If seconds >= 60 Then
-            Dim td As Date = Date.FromOADate(seconds / 86400)
             ' For example, 125 s is shown as "02:05".
-            Return td.ToString("mm:ss")
+            Return Date.FromOADate(seconds / 86400).ToString("mm:ss")
         End If
         ' CInt rounds half to even, so 2.5 is shown as "2".
-        Dim s As Integer = CInt(seconds)
-        Return s.ToString
+        Return CInt(seconds).ToString
     End Function
 #End Region
 
@@ -39,7 +37,6 @@ Module Utils_UsefulFunctions
         Dim firstSlash As Integer = work.IndexOf("/")
         If firstSlash <= 0 Then Return ""
 
-        Dim server As String = work.Substring(0, firstSlash)
         Dim rest As String = work.Substring(firstSlash + 1)
 
         If String.IsNullOrEmpty(rest) Then Return ""
@@ -122,12 +119,10 @@ Module Utils_UsefulFunctions
 
     '' ------------------------------------------------------------------------ Get_DesktopListView_Handle
     Private Function Get_DesktopListView_Handle() As Int32
-        Dim h, h1, h2, h3 As Int32
+        Dim h1, h2 As Int32
         h1 = FindWindow("Progman", Nothing)                                  ' Windows Explorer Process
         h2 = FindWindowEx(h1, 0, "SHELLDLL_defVIEW", Nothing)                ' Windows Explorer Render Area
-        h3 = FindWindowEx(h2, 0, "SysListView32", Nothing)                   ' Windows Explorer List View
-        h = h3
-        Return h
+        Return FindWindowEx(h2, 0, "SysListView32", Nothing)                 ' Windows Explorer List View
     End Function
 
     '' ---------------------------------------------------------------------------------------   RETURN DESKTOP FOLDER PATH
