@@ -50,9 +50,8 @@ Public Class FileIcons
     End Function
     ''''''
     Private Shared Function _getIcon(ByVal sFileName As String, ByVal uFlags As Integer) As System.Drawing.Icon
-        Dim oIcon As System.Drawing.Icon
+        Dim oIcon As System.Drawing.Icon = Nothing
         Dim oFileInfo As New SHFILEINFO
-        oIcon = Nothing
         Try
             ' If the call fails, hIcon stays zero and Icon.FromHandle throws; the exception is
             ' caught and Nothing is returned. The returned icon is a copy that owns its handle,
@@ -78,8 +77,7 @@ Public Class FileIcons
     ''''''''''''''
     Private Shared Function _getFolderIcon(ByVal sFileName As String, ByVal uFlags As Integer) As System.Drawing.Icon
         Dim oFileInfo As New SHFILEINFO
-        Dim nRet As Integer
-        nRet = SHGetFileInfo(sFileName, FILE_ATTRIBUTE_DIRECTORY, oFileInfo, Marshal.SizeOf(oFileInfo), uFlags)
+        SHGetFileInfo(sFileName, FILE_ATTRIBUTE_DIRECTORY, oFileInfo, Marshal.SizeOf(oFileInfo), uFlags)
         ' Unlike _getIcon there is no Try here, so a failed lookup throws from FromHandle to the
         ' caller. As there, a copy is returned and the shell's handle is destroyed.
         _getFolderIcon = System.Drawing.Icon.FromHandle(oFileInfo.hIcon).Clone()
