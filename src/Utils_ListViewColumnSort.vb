@@ -28,30 +28,28 @@ Module Utils_ListViewColumnSort
             Dim compare_result As Integer
             ' Every item needs at least three sub-items, otherwise SubItems(2) throws. A value of
             ' "dir" marks a folder.
-            Dim stringX As String = itemX.SubItems(2).Text
-            Dim stringY As String = itemY.SubItems(2).Text
+            Dim typeX As String = itemX.SubItems(2).Text
+            Dim typeY As String = itemY.SubItems(2).Text
 
             ' Get the sub-item values.
-            Dim stringX1 As String = If((itemX.SubItems.Count > m_ColumnNumber), itemX.SubItems(m_ColumnNumber).Text, "")
-            Dim stringY1 As String = If((itemY.SubItems.Count > m_ColumnNumber), itemY.SubItems(m_ColumnNumber).Text, "")
+            Dim valueX As String = If(itemX.SubItems.Count > m_ColumnNumber, itemX.SubItems(m_ColumnNumber).Text, "")
+            Dim valueY As String = If(itemY.SubItems.Count > m_ColumnNumber, itemY.SubItems(m_ColumnNumber).Text, "")
 
-            If stringX <> stringY Then
-                If stringX = "dir" Then Return If((m_SortOrder = SortOrder.Ascending), -1, 1)
-                If stringY = "dir" Then Return If((m_SortOrder = SortOrder.Ascending), 1, -1)
+            If typeX <> typeY Then
+                If typeX = "dir" Then Return If(m_SortOrder = SortOrder.Ascending, -1, 1)
+                If typeY = "dir" Then Return If(m_SortOrder = SortOrder.Ascending, 1, -1)
             End If
 
-            compare_result = 0
             ' Column 1 is compared by its digits alone, so "1.234 KB" becomes 1234. Other columns
             ' use the Explorer order, which puts "a2" before "a10".
             If m_ColumnNumber = 1 Then
-                Dim iX As Long = GetNumericValue(stringX1)
-                compare_result = iX.CompareTo(GetNumericValue(stringY1))
+                compare_result = GetNumericValue(valueX).CompareTo(GetNumericValue(valueY))
             Else
-                compare_result = StrCmpLogicalW(stringX1, stringY1)
+                compare_result = StrCmpLogicalW(valueX, valueY)
             End If
 
             ' Return the correct result depending on whether we're sorting ascending or descending.
-            Return If((m_SortOrder = SortOrder.Ascending), compare_result, -compare_result)
+            Return If(m_SortOrder = SortOrder.Ascending, compare_result, -compare_result)
         End Function
     End Class
 
@@ -110,7 +108,7 @@ Module Utils_ListViewColumnSort
             If Char.IsDigit(ch) Then result &= ch
         Next ch
         ' A run of digits beyond the range of Long throws OverflowException.
-        Return If((result = ""), 0, CType(result, Long))
+        Return If(result = "", 0, CType(result, Long))
     End Function
 #End Region
 
